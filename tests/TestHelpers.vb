@@ -75,7 +75,10 @@ Friend Module TestHelpers
         Return file
     End Function
 
-    ''' <summary>Selects file as Loading File does, reads it and checks it as the chosen method says.</summary>
+    ''' <summary>
+    ''' Selects file as Loading File does, reads it and checks it as the chosen method says; a file
+    ''' that passes enables Upgrade.
+    ''' </summary>
     Public Function LoadHexFile(ByVal form As MainForm, ByVal file As String) As Integer
         gFilePath = file
         gFileName = "\" & Path.GetFileName(file)
@@ -84,9 +87,12 @@ Friend Module TestHelpers
             Return result
         End If
         If gCheckCRC32rdo = True Then
-            Return form.VerifyCRC32()
+            result = form.VerifyCRC32()
+        Else
+            result = form.VerifyCheckSum(checkSumAllData)
         End If
-        Return form.VerifyCheckSum(checkSumAllData)
+        form.Upgradebtn.Enabled = (result = 0)
+        Return result
     End Function
 
 End Module
