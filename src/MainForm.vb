@@ -187,6 +187,7 @@ Exception1:
         End If
     End Sub
     Public Function GetChipaddr()
+        On Error GoTo Exception
         ' The defaults are written only when the file is missing; an existing file is never
         ' overwritten. Values are hex: NodeStartID=75 means &H75 = 117, and 50A means 1290.
         If Dir(Application.StartupPath + "\ChipIDsetting.cfg", vbNormal) = "" Then '如果不存在该文件,创建一个
@@ -239,7 +240,10 @@ Exception1:
                     gNodeJumpID = CInt("&H" & s(1).Trim)
             End Select
         Loop
+' A value that is not hex stops the reading here; the file is still closed.
+Exception:
         sr.Close()
+        ExceptionHandling("GetChipaddr", Err.Number, Err.Description)
         ' Callers ignore the return value.
         Return Nothing
     End Function
@@ -407,12 +411,14 @@ Exception:
         ' Reached only when every check passed; each failure jumps past these two lines.
         gLoadingFileFlag = 1
         Upgradebtn.Enabled = True
-' Reached on success too; result picks the message.
+' Reached on success too; result picks the message. A failed file has already overwritten
+' DataBuffer, so Upgrade is disabled until a file passes.
 Exception:
         If result = 0 Then
             Statusrtx.AppendText("Loading hex file Pass!" & vbCrLf)
         Else
             Statusrtx.AppendText("Loading hex file Fail!" & vbCrLf)
+            Upgradebtn.Enabled = False
         End If
         ExceptionHandling("Loadingbtn_Click", Err.Number, Err.Description)
 
@@ -433,6 +439,8 @@ Exception:
         Dim result As Integer = 0
 
         checkSumAllData = 0
+        ' Bytes past the end of a smaller file must not keep an earlier file's data.
+        Array.Clear(DataBuffer, 0, DataBuffer.Length)
 
         Dim sr As TextReader = File.OpenText(gFilePath)
         Dim szStart, szEnd As String
@@ -538,7 +546,8 @@ Exception:
 
         Next
 Exception:
-        sr.Close()
+        ' sr is Nothing when the file could not be opened.
+        If sr IsNot Nothing Then sr.Close()
         If Err.Number <> 0 Then
             result = 255
         End If
@@ -1282,7 +1291,7 @@ Exception:
         If picType = 0 Then
             If gPICUsingFlag(picType) = True Then
                 gCAN_SendID = gPIC_sendID(picType)
-                gCAN_ReadID = gPIC_sendID(picType)
+                gCAN_ReadID = gPIC_readID(picType)
                 Statusrtx.AppendText("Upgrade MCUP Chip1..." & vbCrLf)
                 result = 0
                 gProgramCount += 1
@@ -1293,7 +1302,7 @@ Exception:
         ElseIf picType = 1 Then
             If gPICUsingFlag(picType) = True Then
                 gCAN_SendID = gPIC_sendID(picType)
-                gCAN_ReadID = gPIC_sendID(picType)
+                gCAN_ReadID = gPIC_readID(picType)
                 Statusrtx.AppendText("Upgrade MCUP Chip2..." & vbCrLf)
                 result = 0
                 gProgramCount += 1
@@ -1304,7 +1313,7 @@ Exception:
         ElseIf picType = 2 Then
             If gPICUsingFlag(picType) = True Then
                 gCAN_SendID = gPIC_sendID(picType)
-                gCAN_ReadID = gPIC_sendID(picType)
+                gCAN_ReadID = gPIC_readID(picType)
                 Statusrtx.AppendText("Upgrade MCUP Chip3..." & vbCrLf)
                 result = 0
                 gProgramCount += 1
@@ -1315,7 +1324,7 @@ Exception:
         ElseIf picType = 3 Then
             If gPICUsingFlag(picType) = True Then
                 gCAN_SendID = gPIC_sendID(picType)
-                gCAN_ReadID = gPIC_sendID(picType)
+                gCAN_ReadID = gPIC_readID(picType)
                 Statusrtx.AppendText("Upgrade MCUP Chip4..." & vbCrLf)
                 result = 0
                 gProgramCount += 1
@@ -1975,7 +1984,8 @@ Exception:
                 End If
             End If
         Next
-        If result = 0 Then
+        ' Success only when an echo was confirmed; a last read of another frame leaves result 0.
+        If confirmOk = 1 Then
             Exit Function
         End If
         result = 1

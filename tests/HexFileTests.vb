@@ -33,6 +33,17 @@ Public Class HexFileTests
         Assert.Equal(1, LoadHexFile(form, WriteHexFile("App.hex", text)))
     End Sub
 
+    <Fact>
+    Public Sub LoadingAFileThatFailsDisablesUpgrade()
+        Dim form As MainForm = ShowMainForm()
+        LoadThroughDialog(form, WriteHexFile("App({crc}).hex", HexText(RandomImage(4096, 6), gPIC18hexstart)))
+        Assert.True(form.Upgradebtn.Enabled)
+
+        LoadThroughDialog(form, WriteHexFile("New(00000000).hex", HexText(RandomImage(4096, 7), gPIC18hexstart)))
+        Assert.Contains("Loading hex file Fail!", Find(Of RichTextBox)(form, "Statusrtx").Text)
+        Assert.False(form.Upgradebtn.Enabled)
+    End Sub
+
     ''' <summary>
     ''' A 32 KB MCUP image whose last 4 bytes hold the sum of &amp;H1000 to &amp;H7FFB, most
     ''' significant first.

@@ -95,4 +95,77 @@ Friend Module TestHelpers
         Return result
     End Function
 
+    ''' <summary>Clicks Loading File and, in its file dialog, types file and presses Open.</summary>
+    Public Sub LoadThroughDialog(ByVal form As MainForm, ByVal file As String)
+        Dim timer As New Timer With {.Interval = 200}
+        AddHandler timer.Tick,
+            Sub()
+                Dim dialog As Form = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.Text = form.OpenFileDialog1.Title)
+                If dialog Is Nothing Then
+                    Return
+                End If
+                timer.Stop()
+                AllControls(dialog).OfType(Of ComboBox)().First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = file
+                AllControls(dialog).OfType(Of Button)().First(Function(b) b.Text.Replace("&", "") = "Open").PerformClick()
+            End Sub
+        timer.Start()
+        Find(Of Button)(form, "Loadingbtn").PerformClick()
+        timer.Dispose()
+    End Sub
+
+    Private Iterator Function AllControls(ByVal parent As Control) As IEnumerable(Of Control)
+        For Each child As Control In parent.Controls
+            Yield child
+            For Each grandchild As Control In AllControls(child)
+                Yield grandchild
+            Next
+        Next
+    End Function
+
 End Module
+
+''' <summary>
+''' A serial line (a pseudo-terminal) on which another node keeps sending a frame that answers
+''' nothing the program sends.
+''' </summary>
+Public Class BusyLine
+    Implements IDisposable
+
+    <DllImport("libc")>
+    Private Shared Function openpty(ByRef master As Integer, ByRef slave As Integer, <Out> ByVal name() As Byte, ByVal termp As IntPtr, ByVal winp As IntPtr) As Integer
+    End Function
+    <DllImport("libc")>
+    Private Shared Function write(ByVal fd As Integer, ByVal buf() As Byte, ByVal count As IntPtr) As IntPtr
+    End Function
+    <DllImport("libc")>
+    Private Shared Function close(ByVal fd As Integer) As Integer
+    End Function
+
+    Private master, slave As Integer
+    Private sending As Boolean = True
+    Private ReadOnly sender As Threading.Thread
+    Public ReadOnly Port As String
+
+    Public Sub New()
+        Dim name(255) As Byte
+        openpty(master, slave, name, IntPtr.Zero, IntPtr.Zero)
+        Port = System.Text.Encoding.ASCII.GetString(name, 0, Array.IndexOf(name, CByte(0)))
+        ' A read reply of node &H20, sent every millisecond.
+        Dim frame() As Byte = {&H20, &H3, &H2, &H0, &H0, &H4, &H43}
+        sender = New Threading.Thread(Sub()
+                                          Do While sending
+                                              write(master, frame, New IntPtr(frame.Length))
+                                              Threading.Thread.Sleep(1)
+                                          Loop
+                                      End Sub)
+        sender.Start()
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        sending = False
+        sender.Join()
+        close(slave)
+        close(master)
+    End Sub
+
+End Class

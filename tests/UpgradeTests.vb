@@ -83,4 +83,15 @@ Public Class UpgradeTests
         Assert.Equal(2, gFailCount)
     End Sub
 
+    <Fact>
+    Public Sub ACanFrameFailsWhenNoEchoComesBack()
+        Dim form As MainForm = ShowMainForm()
+        Using line As New BusyLine()
+            Find(Of ComboBox)(form, "Serialportcmb").Text = line.Port
+            Find(Of Button)(form, "Openportbtn").PerformClick()
+            Assert.Equal(1, form.SendPic18Data(gNodeJumpID, gPICBootSendID, New Byte(7) {}))
+            CloseForms()
+        End Using
+    End Sub
+
 End Class
