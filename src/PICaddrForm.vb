@@ -5,9 +5,9 @@ Public Class PICaddrForm
 
     ''' <summary>
     ''' Each key press tests a single character, so this unanchored pattern accepts exactly one hex
-    ''' digit. Inside WndProc the parameter named m hides this field.
+    ''' digit.
     ''' </summary>
-    Private ReadOnly m As Regex = New Regex("[A-Fa-f0-9]")
+    Private ReadOnly hexDigit As Regex = New Regex("[A-Fa-f0-9]")
 
     Protected Overrides Sub WndProc(ByRef m As System.Windows.Forms.Message)
         ' &HA3 is WM_NCLBUTTONDBLCLK. Dropping it stops a title-bar double-click from maximizing
@@ -111,10 +111,10 @@ Public Class PICaddrForm
         ' The file is overwritten, not appended, as UTF-8 with a byte order mark. Lines are
         ' key=value joined by CRLF, with no trailing newline. The trimmed text is stored as typed,
         ' not the converted number, so "001a" stays "001a".
-        Dim Str As StreamWriter = New StreamWriter(Application.StartupPath & "\ChipIDsetting.cfg", False, System.Text.Encoding.UTF8)
-        Str.Write(content)
-        Str.Flush()
-        Str.Close()
+        Dim sw As StreamWriter = New StreamWriter(Application.StartupPath & "\ChipIDsetting.cfg", False, System.Text.Encoding.UTF8)
+        sw.Write(content)
+        sw.Flush()
+        sw.Close()
 
         Tiplbl.Text = "Saved successfully"
         Tiplbl.ForeColor = Color.Green
@@ -135,12 +135,12 @@ Public Class PICaddrForm
     ''' Backspace always passes and any other non-hex character is swallowed. The length test sees
     ''' the text before the new key is added, so at most 8 hex digits (32 bits) fit.
     ''' </summary>
-    Private Sub PIC01txt_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles PIC01Sendtxt.KeyPress
+    Private Sub PIC01Sendtxt_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles PIC01Sendtxt.KeyPress
 
         Tiplbl.Text = ""
 
         If e.KeyChar <> vbBack Then
-            If m.IsMatch(e.KeyChar) Then
+            If hexDigit.IsMatch(e.KeyChar) Then
                 If PIC01Sendtxt.Text.Trim.Length >= 8 Then '加入判断合法扩展ID字符串长度的代码
                     e.Handled = True
                     Exit Sub '如果满了，则进行处理
@@ -153,12 +153,12 @@ Public Class PICaddrForm
 
     End Sub
 
-    Private Sub PIC02txt_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles PIC02Sendtxt.KeyPress
+    Private Sub PIC02Sendtxt_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles PIC02Sendtxt.KeyPress
 
         Tiplbl.Text = ""
 
         If e.KeyChar <> vbBack Then
-            If m.IsMatch(e.KeyChar) Then
+            If hexDigit.IsMatch(e.KeyChar) Then
                 If PIC02Sendtxt.Text.Trim.Length >= 8 Then '加入判断合法扩展ID字符串长度的代码
                     e.Handled = True
                     Exit Sub '如果满了，则进行处理
@@ -171,12 +171,12 @@ Public Class PICaddrForm
 
     End Sub
 
-    Private Sub PIC03txt_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles PIC03Sendtxt.KeyPress
+    Private Sub PIC03Sendtxt_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles PIC03Sendtxt.KeyPress
 
         Tiplbl.Text = ""
 
         If e.KeyChar <> vbBack Then
-            If m.IsMatch(e.KeyChar) Then
+            If hexDigit.IsMatch(e.KeyChar) Then
                 If PIC03Sendtxt.Text.Trim.Length >= 8 Then '加入判断合法扩展ID字符串长度的代码
                     e.Handled = True
                     Exit Sub '如果满了，则进行处理
@@ -188,12 +188,12 @@ Public Class PICaddrForm
 
     End Sub
 
-    Private Sub PIC04txt_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles PIC04Sendtxt.KeyPress
+    Private Sub PIC04Sendtxt_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles PIC04Sendtxt.KeyPress
 
         Tiplbl.Text = ""
 
         If e.KeyChar <> vbBack Then
-            If m.IsMatch(e.KeyChar) Then
+            If hexDigit.IsMatch(e.KeyChar) Then
                 If PIC04Sendtxt.Text.Trim.Length >= 8 Then '加入判断合法扩展ID字符串长度的代码
                     e.Handled = True
                     Exit Sub '如果满了，则进行处理
@@ -209,7 +209,7 @@ Public Class PICaddrForm
         Tiplbl.Text = ""
 
         If e.KeyChar <> vbBack Then
-            If m.IsMatch(e.KeyChar) Then
+            If hexDigit.IsMatch(e.KeyChar) Then
                 If PIC01Readtxt.Text.Trim.Length >= 8 Then '加入判断合法扩展ID字符串长度的代码
                     e.Handled = True
                     Exit Sub '如果满了，则进行处理
@@ -225,7 +225,7 @@ Public Class PICaddrForm
         Tiplbl.Text = ""
 
         If e.KeyChar <> vbBack Then
-            If m.IsMatch(e.KeyChar) Then
+            If hexDigit.IsMatch(e.KeyChar) Then
                 If PIC02Readtxt.Text.Trim.Length >= 8 Then '加入判断合法扩展ID字符串长度的代码
                     e.Handled = True
                     Exit Sub '如果满了，则进行处理
@@ -241,7 +241,7 @@ Public Class PICaddrForm
         Tiplbl.Text = ""
 
         If e.KeyChar <> vbBack Then
-            If m.IsMatch(e.KeyChar) Then
+            If hexDigit.IsMatch(e.KeyChar) Then
                 If PIC02Readtxt.Text.Trim.Length >= 8 Then '加入判断合法扩展ID字符串长度的代码
                     e.Handled = True
                     Exit Sub '如果满了，则进行处理
@@ -257,7 +257,7 @@ Public Class PICaddrForm
         Tiplbl.Text = ""
 
         If e.KeyChar <> vbBack Then
-            If m.IsMatch(e.KeyChar) Then
+            If hexDigit.IsMatch(e.KeyChar) Then
                 If PIC02Readtxt.Text.Trim.Length >= 8 Then '加入判断合法扩展ID字符串长度的代码
                     e.Handled = True
                     Exit Sub '如果满了，则进行处理
@@ -273,11 +273,11 @@ Public Class PICaddrForm
     ''' Same filter as the address boxes but capped at 2 hex digits, one byte, so the largest value
     ''' is FF (255).
     ''' </summary>
-    Private Sub NodeIDtxt_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles NodeStartIDtxt.KeyPress
+    Private Sub NodeStartIDtxt_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles NodeStartIDtxt.KeyPress
         Tiplbl.Text = ""
 
         If e.KeyChar <> vbBack Then
-            If m.IsMatch(e.KeyChar) Then
+            If hexDigit.IsMatch(e.KeyChar) Then
                 If NodeStartIDtxt.Text.Trim.Length >= 2 Then '加入判断合法扩展ID字符串长度的代码
                     e.Handled = True
                     Exit Sub '如果满了，则进行处理
@@ -294,7 +294,7 @@ Public Class PICaddrForm
         Tiplbl.Text = ""
 
         If e.KeyChar <> vbBack Then
-            If m.IsMatch(e.KeyChar) Then
+            If hexDigit.IsMatch(e.KeyChar) Then
                 If NodeJumpIDtxt.Text.Trim.Length >= 2 Then '加入判断合法扩展ID字符串长度的代码
                     e.Handled = True
                     Exit Sub '如果满了，则进行处理
