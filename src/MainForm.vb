@@ -1,8 +1,5 @@
 Imports System.IO
-Imports System.Runtime.InteropServices
 Imports System.IO.Ports
-Imports System.Text.RegularExpressions
-Imports System.IO.StreamReader
 
 ''' <summary>
 ''' Runs the whole upgrade in the form's event handlers: port setup, hex loading and checks, and the
@@ -182,7 +179,7 @@ Exception1:
     Protected Overrides Sub WndProc(ByRef m As System.Windows.Forms.Message)
         ' A message reaches the base form only when Msg is neither &HA3 nor &H03 and WParam is not
         ' &HF012. Every other message is dropped here and gets no default handling.
-        If m.Msg <> Convert.ToInt32("0xA3", 16) And m.Msg <> Convert.ToInt32("0x0003", 16) And m.WParam <> Convert.ToInt32("0xF012", 16) Then
+        If m.Msg <> &HA3 And m.Msg <> &H3 And m.WParam <> &HF012 Then
             MyBase.WndProc(m)
         End If
     End Sub
@@ -558,7 +555,6 @@ Exception:
     Public Function VerifyCheckSum(ByVal checksum As Double) As Byte
         On Error GoTo Exception
         Dim result As Integer = 0
-        Dim rx As New Regex("(?i)(?<=\()([A-Fa-f0-9]{8})(?=\))")
 
         If enableCheckSumFlag = True Then
             checkSumString = ""
@@ -576,7 +572,7 @@ Exception:
             checkSumString = gFileName.Split("(")(1).Split(")")(0).PadLeft(8, "0")
 
             '比较校验和和文件名的校验和
-            If Checksumlbl.Text.ToString <> checkSumString Then
+            If Checksumlbl.Text <> checkSumString Then
                 Statusrtx.AppendText("File name checksum error" & vbCrLf)
                 result = 2
                 GoTo Exception
@@ -615,11 +611,9 @@ Exception:
     Public Function VerifyCRC32() As Byte
         On Error GoTo Exception
         Dim result As Integer = 0
-        Dim val_temp(4) As Byte
         Dim crc As New CRC32
         Dim hashValue As String = String.Empty
         Dim hashFileString As String
-        Dim rx As New Regex("(?i)(?<=\()([A-Fa-f0-9]{8})(?=\))")
 
         ' Forced to True, so the toggle in CheckSumbtn_Click has no effect on this check.
         enableCheckSumFlag = True
@@ -922,7 +916,7 @@ Exception:
         SendDataBuff(10) = CRCData \ 256
         sendstr = ""
         For i As Integer = 0 To 10
-            sendstr = sendstr & Hex(CInt((SendDataBuff(i)))).PadLeft(2, "0")
+            sendstr = sendstr & Hex(SendDataBuff(i)).PadLeft(2, "0")
         Next
         Statusrtx.AppendText("      MCUS:Send: " & sendstr & vbCrLf)
         Dim starttime_System As Long = GetTickCount()
@@ -934,7 +928,7 @@ Exception:
             If returnLen > 1 Then
                 ReturnString = ""
                 For i As Integer = 0 To returnLen - 1
-                    ReturnString = ReturnString & Hex(CInt((ReadDataBuff(i)))).PadLeft(2, "0")
+                    ReturnString = ReturnString & Hex(ReadDataBuff(i)).PadLeft(2, "0")
                 Next
                 Statusrtx.AppendText("      Return: " & ReturnString & vbCrLf)
             End If
@@ -985,7 +979,7 @@ Exception:
         If gDebugEnable = True Then
             sendstr = ""
             For i As Integer = 0 To 10
-                sendstr = sendstr & Hex(CInt((SendDataBuff(i)))).PadLeft(2, "0")
+                sendstr = sendstr & Hex(SendDataBuff(i)).PadLeft(2, "0")
             Next
         End If
 
@@ -1025,7 +1019,7 @@ Exception:
         If gDebugEnable = True Then
             sendstr = ""
             For i As Integer = 0 To 7
-                sendstr = sendstr & Hex(CInt((SendDataBuff(i)))).PadLeft(2, "0")
+                sendstr = sendstr & Hex(SendDataBuff(i)).PadLeft(2, "0")
             Next
         End If
         ' Up to 11 tries, 20 ms apart. Reply byte 2 is not compared; byte 3 must be &H02 and byte
@@ -1036,7 +1030,7 @@ Exception:
                 If returnLen > 1 Then
                     ReturnString = ""
                     For i As Integer = 0 To returnLen - 1
-                        ReturnString = ReturnString & Hex(CInt((ReadDataBuff(i)))).PadLeft(2, "0")
+                        ReturnString = ReturnString & Hex(ReadDataBuff(i)).PadLeft(2, "0")
                     Next
                 End If
             End If
@@ -1093,7 +1087,7 @@ Exception:
         If gDebugEnable = True Then
             sendstr = ""
             For i As Integer = 0 To 10
-                sendstr = sendstr & Hex(CInt((SendDataBuff(i)))).PadLeft(2, "0")
+                sendstr = sendstr & Hex(SendDataBuff(i)).PadLeft(2, "0")
             Next
         End If
 
@@ -1103,7 +1097,7 @@ Exception:
                 If returnLen > 1 Then
                     ReturnString = ""
                     For i As Integer = 0 To returnLen - 1
-                        ReturnString = ReturnString & Hex(CInt((ReadDataBuff(i)))).PadLeft(2, "0")
+                        ReturnString = ReturnString & Hex(ReadDataBuff(i)).PadLeft(2, "0")
                     Next
                 End If
             End If
@@ -1153,7 +1147,7 @@ Exception:
         If gDebugEnable = True Then
             sendstr = ""
             For i As Integer = 0 To 7
-                sendstr = sendstr & Hex(CInt((SendDataBuff(i)))).PadLeft(2, "0")
+                sendstr = sendstr & Hex(SendDataBuff(i)).PadLeft(2, "0")
             Next
         End If
 
@@ -1170,7 +1164,7 @@ Exception:
                 If returnLen > 1 Then
                     ReturnString = ""
                     For i As Integer = 0 To returnLen - 1
-                        ReturnString = ReturnString & Hex(CInt((ReadDataBuff(i)))).PadLeft(2, "0")
+                        ReturnString = ReturnString & Hex(ReadDataBuff(i)).PadLeft(2, "0")
                     Next
                 End If
             End If
@@ -1667,7 +1661,7 @@ Exception:
             ' 223 gives (448 + 224)/896 = 75.00%.
             Persentlbl.Text = Format((((flashEnd * (gProgramCount - 1)) + pageAddr + 1) / (flashEnd * iPackCount)) * 100, "0.00") & "%"
             For j = 0 To &H3F
-                tempNum = (CInt((progress * &H40)) + j) '读取64字节数据
+                tempNum = CInt(progress * &H40) + j '读取64字节数据
                 writeData(j) = DataBuffer(tempNum)
 
             Next
@@ -2231,7 +2225,7 @@ RESEND_INFOMATION:
             If gDebugEnable = True Then
                 sendstr = ""
                 For i As Integer = 0 To 12
-                    sendstr = sendstr & Hex(CInt((SendDataBuff(i)))).PadLeft(2, "0")
+                    sendstr = sendstr & Hex(SendDataBuff(i)).PadLeft(2, "0")
                 Next
             End If
 
@@ -2241,7 +2235,7 @@ RESEND_INFOMATION:
                     If returnLen > 1 Then
                         ReturnString = ""
                         For i As Integer = 0 To returnLen - 1
-                            ReturnString = ReturnString & Hex(CInt((ReadDataBuff(i)))).PadLeft(2, "0")
+                            ReturnString = ReturnString & Hex(ReadDataBuff(i)).PadLeft(2, "0")
                         Next
                     End If
                 End If
@@ -2313,7 +2307,7 @@ Exception:
         If gDebugEnable = True Then
             sendstr = ""
             For i As Integer = 0 To 7
-                sendstr = sendstr & Hex(CInt((SendDataBuff(i)))).PadLeft(2, "0")
+                sendstr = sendstr & Hex(SendDataBuff(i)).PadLeft(2, "0")
             Next
         End If
 
@@ -2323,7 +2317,7 @@ Exception:
                 If returnLen > 1 Then
                     ReturnString = ""
                     For i As Integer = 0 To returnLen - 1
-                        ReturnString = ReturnString & Hex(CInt((ReadDataBuff(i)))).PadLeft(2, "0")
+                        ReturnString = ReturnString & Hex(ReadDataBuff(i)).PadLeft(2, "0")
                     Next
                 End If
             End If
@@ -2384,7 +2378,7 @@ RESEND_ERASEDATAINFOMATION:
             If gDebugEnable = True Then
                 sendstr = ""
                 For i As Integer = 0 To 10
-                    sendstr = sendstr & Hex(CInt((SendDataBuff(i)))).PadLeft(2, "0")
+                    sendstr = sendstr & Hex(SendDataBuff(i)).PadLeft(2, "0")
                 Next
             End If
 
@@ -2394,7 +2388,7 @@ RESEND_ERASEDATAINFOMATION:
                     If returnLen > 1 Then
                         ReturnString = ""
                         For i As Integer = 0 To returnLen - 1
-                            ReturnString = ReturnString & Hex(CInt((ReadDataBuff(i)))).PadLeft(2, "0")
+                            ReturnString = ReturnString & Hex(ReadDataBuff(i)).PadLeft(2, "0")
                         Next
                     End If
                 End If
@@ -2461,7 +2455,7 @@ Exception:
         If gDebugEnable = True Then
             sendstr = ""
             For i As Integer = 0 To 7
-                sendstr = sendstr & Hex(CInt((SendDataBuff(i)))).PadLeft(2, "0")
+                sendstr = sendstr & Hex(SendDataBuff(i)).PadLeft(2, "0")
             Next
         End If
 
@@ -2471,7 +2465,7 @@ Exception:
                 If returnLen > 1 Then
                     ReturnString = ""
                     For i As Integer = 0 To returnLen - 1
-                        ReturnString = ReturnString & Hex(CInt((ReadDataBuff(i)))).PadLeft(2, "0")
+                        ReturnString = ReturnString & Hex(ReadDataBuff(i)).PadLeft(2, "0")
                     Next
                 End If
             End If
@@ -2646,7 +2640,7 @@ Exception:
         If gDebugEnable = True Then
             sendstr = ""
             For i As Integer = 0 To 10
-                sendstr = sendstr & Hex(CInt((SendDataBuff(i)))).PadLeft(2, "0")
+                sendstr = sendstr & Hex(SendDataBuff(i)).PadLeft(2, "0")
             Next
             Statusrtx.AppendText("      MCUS:Send: " & sendstr & vbCrLf)
         End If
@@ -2658,7 +2652,7 @@ Exception:
                 If returnLen > 1 Then
                     ReturnString = ""
                     For i As Integer = 0 To returnLen - 1
-                        ReturnString = ReturnString & Hex(CInt((ReadDataBuff(i)))).PadLeft(2, "0")
+                        ReturnString = ReturnString & Hex(ReadDataBuff(i)).PadLeft(2, "0")
                     Next
                     Statusrtx.AppendText("      Return: " & ReturnString & vbCrLf)
                 End If
@@ -2705,7 +2699,7 @@ Exception:
         If gDebugEnable = True Then
             sendstr = ""
             For i As Integer = 0 To 7
-                sendstr = sendstr & Hex(CInt((SendDataBuff(i)))).PadLeft(2, "0")
+                sendstr = sendstr & Hex(SendDataBuff(i)).PadLeft(2, "0")
             Next
             Statusrtx.AppendText("      MCUS:Send: " & sendstr & vbCrLf)
         End If
@@ -2716,7 +2710,7 @@ Exception:
                 If returnLen > 1 Then
                     ReturnString = ""
                     For i As Integer = 0 To returnLen - 1
-                        ReturnString = ReturnString & Hex(CInt((ReadDataBuff(i)))).PadLeft(2, "0")
+                        ReturnString = ReturnString & Hex(ReadDataBuff(i)).PadLeft(2, "0")
                     Next
                     Statusrtx.AppendText("      Return: " & ReturnString & vbCrLf)
                 End If
